@@ -117,4 +117,18 @@ Public Class MyInputHidden
         MyBase.Attributes.Add("MyName", MyName)
         MyBase.Attributes.Add("DBTableName", DBTableName)
     End Sub
+
+    ''' <summary>
+    ''' An HTML control writes each view state key as an attribute, so the data type and filter
+    ''' settings are taken out while the tag is written and put back after.
+    ''' </summary>
+    Protected Overrides Sub RenderAttributes(ByVal writer As HtmlTextWriter)
+        Dim keys As String() = {"DBFieldDataType", "MyWhereText", "MyWhereOperator"}
+        Dim values As Object() = Array.ConvertAll(keys, Function(key) ViewState(key))
+        Array.ForEach(keys, AddressOf ViewState.Remove)
+        MyBase.RenderAttributes(writer)
+        For i As Integer = 0 To keys.Length - 1
+            If values(i) IsNot Nothing Then ViewState(keys(i)) = values(i)
+        Next
+    End Sub
 End Class
