@@ -40,7 +40,7 @@ Public Class MyButtonConfirm
         
         ' The script is built at Init, so only messages already set by then, such as those
         ' from markup, reach it. Later assignments do not change it.
-        Dim strScript1 As String = ("confirm('" & ConfirmMessage1 & "')")
+        Dim strScript1 As String = "confirm('" & ConfirmMessage1 & "')"
         ' With no second message, accepting the first prompt alone lets the postback go ahead.
         Dim strScript2 As String = If(String.IsNullOrEmpty(ConfirmMessage2), " return true ", " return confirm('" & ConfirmMessage2 & "');")
         Me.Attributes.Add("onclick", "if (" & strScript1 & ") {" & strScript2 & "} else {return false; }")
